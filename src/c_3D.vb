@@ -26,11 +26,24 @@ Public Class c_3D
     Private b_smoothing As Boolean 'when true, fill black dots to obtain a full image
     Private i_width As Integer
 
+    Public Sub New(ByVal width As Integer, ByVal height As Integer)
+        b_anag = New Bitmap(width, height, PixelFormat.Format24bppRgb)
+        r_anag = New Rectangle(0, 0, width, height)
+        b_3ddm = New Bitmap(width, height, PixelFormat.Format24bppRgb)
+        r_3ddm = New Rectangle(0, 0, width, height)
+        b_chleft = New Bitmap(width, height, PixelFormat.Format24bppRgb)
+        r_chleft = New Rectangle(0, 0, width, height)
+        b_chright = New Bitmap(width, height, PixelFormat.Format24bppRgb)
+        r_chright = New Rectangle(0, 0, width, height)
+        'length in bytes of one 24bpp row
+        i_width = width * 3
+    End Sub
+
     '--BUSINESS METHODS (Requests)
     Public Function RequestAnaglyph(ByVal image As Bitmap, ByVal depthmap As Bitmap) As Boolean
         Try
             ' MaxDepth must stay above MinDepth. Example: MaxDepthPixel 20, MinDepth 10 and
-            ' MaxDepth 210 give 0.1, so a depth of 100 shifts by 10 pixels.
+            ' MaxDepth 210 give 0.1, so a depth of 100 shifts by 9 pixels.
             Dim hfactor As Double = i_hscale / (b_maxp - b_minp) 'data conversion factor
 
             ' The locks are taken on image, then on depthmap; other code that locks both should
@@ -77,9 +90,9 @@ Public Class c_3D
                             ElseIf depth >= b_maxp Then
                                 i_Disp = i_hscale
                             Else
-                                ' Depth is not offset by MinDepth, and the Double result is
+                                ' Depth is offset by MinDepth, and the Double result is
                                 ' rounded when stored as an Integer.
-                                i_Disp = depth * hfactor
+                                i_Disp = (depth - b_minp) * hfactor
                             End If
 
                             ReDim px_sm(2)
