@@ -59,7 +59,7 @@ Public Class c_Kinect
     End Sub
 
     '--INTERNAL ROUTINES
-    Private Sub o_sensor_ColorFrameReady(ByVal pixels() As Byte) Handles o_sensor.ColorFrameReady
+    Private Sub o_sensor_NewColorFrame(ByVal pixels() As Byte) Handles o_sensor.NewColorFrame
         ' The bitmap is made and filled before it is shown through OptimazedImage.
         Dim bm As Bitmap = b_image
         If bm Is Nothing Then
@@ -77,7 +77,7 @@ Public Class c_Kinect
         Post(False)
     End Sub
 
-    Private Sub o_sensor_DepthFrameReady(ByVal distances() As UShort) Handles o_sensor.DepthFrameReady
+    Private Sub o_sensor_NewDepthFrame(ByVal distances() As UShort) Handles o_sensor.NewDepthFrame
         Dim j, p, k, mm As Integer
         If i_frames = 0 Then
             i_report = i_frametoreport

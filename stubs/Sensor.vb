@@ -9,9 +9,9 @@ Public Class Sensor
     Public Const FrameHeight As Integer = 480
 
     ''' <summary>A colour frame: FrameWidth x FrameHeight pixels as B, G, R bytes, rows top down.</summary>
-    Public Event ColorFrameReady(ByVal pixels() As Byte)
+    Public Event NewColorFrame(ByVal pixels() As Byte)
     ''' <summary>A depth frame: FrameWidth x FrameHeight distances in millimetres, 0 where there is no reading.</summary>
-    Public Event DepthFrameReady(ByVal distances() As UShort)
+    Public Event NewDepthFrame(ByVal distances() As UShort)
 
     Private o_colors As New List(Of Byte())
     Private o_depths As New List(Of UShort())
@@ -58,8 +58,8 @@ Public Class Sensor
     Private Sub Replay()
         Dim i As Integer
         Do While b_open
-            RaiseEvent ColorFrameReady(o_colors(i Mod o_colors.Count))
-            RaiseEvent DepthFrameReady(o_depths(i Mod o_depths.Count))
+            RaiseEvent NewColorFrame(o_colors(i Mod o_colors.Count))
+            RaiseEvent NewDepthFrame(o_depths(i Mod o_depths.Count))
             i += 1
             Thread.Sleep(33)
         Loop
