@@ -7,13 +7,19 @@ Public Class c_3DTests
     Private Const Spot As Integer = 20
     Private Shared ReadOnly SpotColor As Color = Color.FromArgb(200, 100, 50)
 
-    'c_3D without smoothing, Displace Scale 9, Max Depth 240, after a request on a black picture
-    'with SpotColor at Spot, whose depth is depth, and depth 0 elsewhere.
-    Private Shared Function Request(ByVal stereo As Boolean, ByVal minDepth As Byte, ByVal depth As Byte) As c_3D
-        Dim _3d As New c_3D(Width, 1)
+    'c_3D of width x height without smoothing, Displace Scale 9, Max Depth 240 and minDepth.
+    Private Shared Function Displace(ByVal width As Integer, ByVal height As Integer, ByVal minDepth As Byte) As c_3D
+        Dim _3d As New c_3D(width, height)
         _3d.MaxDepthPixel = 9
         _3d.MinDepth = minDepth
         _3d.MaxDepth = 240
+        Return _3d
+    End Function
+
+    'Displace after a request on a black picture with SpotColor at Spot, whose depth is depth, and
+    'depth 0 elsewhere.
+    Private Shared Function Request(ByVal stereo As Boolean, ByVal minDepth As Byte, ByVal depth As Byte) As c_3D
+        Dim _3d As c_3D = Displace(Width, 1, minDepth)
         Dim image As Bitmap = Picture(Width, 1, Function(x, y) If(x = Spot, SpotColor, Color.Black))
         Dim depthmap As Bitmap = Picture(Width, 1, Function(x, y) If(x = Spot, Color.FromArgb(depth, depth, depth), Color.Black))
         If stereo Then
@@ -43,11 +49,7 @@ Public Class c_3DTests
             Assert.InRange(shift, last, 9)
             last = shift
         Next
-        Dim _3d As New c_3D(100, 4)
-        _3d.MaxDepthPixel = 9
-        _3d.MinDepth = 100
-        _3d.MaxDepth = 240
-        Assert.True(_3d.RequestAnaglyph(Picture(100, 4, Function(x, y) SpotColor), Picture(100, 4, Function(x, y) Color.FromArgb(150, 150, 150))))
+        Assert.True(Displace(100, 4, 100).RequestAnaglyph(Picture(100, 4, Function(x, y) SpotColor), Picture(100, 4, Function(x, y) Color.FromArgb(150, 150, 150))))
     End Sub
 
     <Fact>
@@ -62,10 +64,7 @@ Public Class c_3DTests
 
     'c_3D holding an anaglyph and a stereoscopic pair of a busy picture, which JPEG quality shows in.
     Private Shared Function Busy() As c_3D
-        Dim _3d As New c_3D(Width, Width)
-        _3d.MaxDepthPixel = 9
-        _3d.MinDepth = 10
-        _3d.MaxDepth = 240
+        Dim _3d As c_3D = Displace(Width, Width, 10)
         Dim image As Bitmap = Picture(Width, Width, Function(x, y) Color.FromArgb((x * 37 + y * 91) Mod 256, (x * x + y * 7) Mod 256, (x * y) Mod 256))
         Dim depthmap As Bitmap = Picture(Width, Width, Function(x, y) Color.FromArgb(0, (x * 13) Mod 256, 0))
         Assert.True(_3d.RequestAnaglyph(image, depthmap))
