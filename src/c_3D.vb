@@ -115,9 +115,13 @@ Public Class c_3D
                             End If
 
                             'mRp is the slope of the right side, mGp the left one
-                            mRp = (CInt(Marshal.ReadByte(bm_sm.Scan0 + px_addr + 3)) - px_sm(0)) / (i_Disp + 1)
-                            ' The left slope is taken toward the previous pixel's red byte.
-                            mGp = (CInt(Marshal.ReadByte(bm_sm.Scan0 + px_addr - 3 + 2)) - px_sm(2)) / (i_Disp + 1)
+                            ' Only a shift uses them, and only a shift keeps both neighbours inside
+                            ' the row margin.
+                            If i_Disp Then
+                                mRp = (CInt(Marshal.ReadByte(bm_sm.Scan0 + px_addr + 3)) - px_sm(0)) / (i_Disp + 1)
+                                ' The left slope is taken toward the previous pixel's red byte.
+                                mGp = (CInt(Marshal.ReadByte(bm_sm.Scan0 + px_addr - 3 + 2)) - px_sm(2)) / (i_Disp + 1)
+                            End If
 
                             If b_smoothing Then
                                 'write the basecolor value until it reach the right side color value
@@ -227,18 +231,21 @@ Public Class c_3D
 
                             ReDim px_buff(2)
                             ' The m values step toward the previous pixel for the left fill; the l
-                            ' values step toward the next pixel for the right fill.
-                            Marshal.Copy(bm_sm.Scan0 + px_addr - 3, px_buff, 0, 3)
+                            ' values step toward the next pixel for the right fill. Only a shift uses
+                            ' them, and only a shift keeps both neighbours inside the row margin.
+                            If i_Disp Then
+                                Marshal.Copy(bm_sm.Scan0 + px_addr - 3, px_buff, 0, 3)
 
-                            mR = (CInt(px_buff(2)) - px_sm(2)) / (i_Disp + 1)
-                            mG = (CInt(px_buff(1)) - px_sm(1)) / (i_Disp + 1)
-                            mB = (CInt(px_buff(0)) - px_sm(0)) / (i_Disp + 1)
+                                mR = (CInt(px_buff(2)) - px_sm(2)) / (i_Disp + 1)
+                                mG = (CInt(px_buff(1)) - px_sm(1)) / (i_Disp + 1)
+                                mB = (CInt(px_buff(0)) - px_sm(0)) / (i_Disp + 1)
 
-                            'the next one
-                            Marshal.Copy(bm_sm.Scan0 + px_addr + 3, px_buff, 0, 3)
-                            lR = (CInt(px_buff(2)) - px_sm(2)) / (i_Disp + 1)
-                            lG = (CInt(px_buff(1)) - px_sm(1)) / (i_Disp + 1)
-                            lB = (CInt(px_buff(0)) - px_sm(0)) / (i_Disp + 1)
+                                'the next one
+                                Marshal.Copy(bm_sm.Scan0 + px_addr + 3, px_buff, 0, 3)
+                                lR = (CInt(px_buff(2)) - px_sm(2)) / (i_Disp + 1)
+                                lG = (CInt(px_buff(1)) - px_sm(1)) / (i_Disp + 1)
+                                lB = (CInt(px_buff(0)) - px_sm(0)) / (i_Disp + 1)
+                            End If
 
                             If b_smoothing Then
                                 'write the basecolor value until it reach the right side color value
@@ -307,15 +314,15 @@ Public Class c_3D
     Public Function SaveStereoscopic(ByVal filename As String, Optional ByVal q As Integer = 80) As Boolean
         Try
             ' A new bitmap is built on each access and disposed after saving.
-            Dim bm As Bitmap = Stereoscopic_DoubleChannel
-            Dim myImageCodecInfo As ImageCodecInfo
-            ' The output is always JPEG, whatever the file name's extension.
-            myImageCodecInfo = GetEncoderInfo(ImageFormat.Jpeg)
-            Dim myEncoderParameters As New EncoderParameters(1)
-            myEncoderParameters.Param(0) = _
-                New EncoderParameter(Encoder.Quality, q)
-            bm.Save(filename, myImageCodecInfo, myEncoderParameters)
-            bm.Dispose()
+            Using bm As Bitmap = Stereoscopic_DoubleChannel
+                Dim myImageCodecInfo As ImageCodecInfo
+                ' The output is always JPEG, whatever the file name's extension.
+                myImageCodecInfo = GetEncoderInfo(ImageFormat.Jpeg)
+                Dim myEncoderParameters As New EncoderParameters(1)
+                myEncoderParameters.Param(0) = _
+                    New EncoderParameter(Encoder.Quality, q)
+                bm.Save(filename, myImageCodecInfo, myEncoderParameters)
+            End Using
             Return True
         Catch ex As Exception
             Return False
@@ -369,6 +376,7 @@ Public Class c_3D
                 g.DrawImage(Me.Stereoscopic_LeftChannel, New Point(0, 0))
                 g.DrawImage(Me.Stereoscopic_RightChannel, _
                     New Point(bm.Width / 2, 0))
+                g.Dispose()
                 Return bm
             Catch ex As Exception
                 Return Nothing

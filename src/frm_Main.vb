@@ -40,7 +40,7 @@ Public Class frm_Main
         ' draw. The 580x435 source matches the size _3d is built with, scaled into the 189x142
         ' box, about one third.
         SyncLock _temp
-            e.Graphics.DrawImage(kinect.OptimazedImage, New Rectangle(0, 0, 189, 142), New Rectangle(0, 0, 580, 435), GraphicsUnit.Pixel)
+            e.Graphics.DrawImage(_temp, New Rectangle(0, 0, 189, 142), New Rectangle(0, 0, 580, 435), GraphicsUnit.Pixel)
         End SyncLock
     End Sub
     Private Sub pb_depth_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pb_depth.Paint
@@ -49,7 +49,7 @@ Public Class frm_Main
         End If
         Dim _temp As Bitmap = kinect.OptimazedDepth
         SyncLock _temp
-            e.Graphics.DrawImage(kinect.OptimazedDepth, New Rectangle(0, 0, 189, 142), New Rectangle(0, 0, 580, 435), GraphicsUnit.Pixel)
+            e.Graphics.DrawImage(_temp, New Rectangle(0, 0, 189, 142), New Rectangle(0, 0, 580, 435), GraphicsUnit.Pixel)
         End SyncLock
     End Sub
 #End Region
