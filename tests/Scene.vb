@@ -5,18 +5,15 @@ Imports System.Runtime.InteropServices
 ''' to feed c_3D, and a message loop for the window.
 ''' </summary>
 Friend Module Scene
-    Friend Const SensorWidth As Integer = 640
-    Friend Const SensorHeight As Integer = 480
-
     'A new folder with one colour frame, pixel(x, y), and a depth frame for each depths(i)(x, y), a
     'value that times 16 is the distance in millimetres.
     Friend Function SensorFolder(ByVal pixel As Func(Of Integer, Integer, Color), ByVal ParamArray depths() As Func(Of Integer, Integer, Integer)) As String
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "k3d-" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(folder)
-        Picture(SensorWidth, SensorHeight, pixel).Save(IO.Path.Combine(folder, "color.png"), ImageFormat.Png)
+        Picture(KinectStandIn.Sensor.FrameWidth, KinectStandIn.Sensor.FrameHeight, pixel).Save(IO.Path.Combine(folder, "color.png"), ImageFormat.Png)
         For i As Integer = 0 To depths.Length - 1
             Dim depth As Func(Of Integer, Integer, Integer) = depths(i)
-            Picture(SensorWidth, SensorHeight, Function(x, y) Color.FromArgb(depth(x, y), depth(x, y), depth(x, y))).Save(IO.Path.Combine(folder, "depth" & i & ".png"), ImageFormat.Png)
+            Picture(KinectStandIn.Sensor.FrameWidth, KinectStandIn.Sensor.FrameHeight, Function(x, y) Color.FromArgb(depth(x, y), depth(x, y), depth(x, y))).Save(IO.Path.Combine(folder, "depth" & i & ".png"), ImageFormat.Png)
         Next
         Return folder
     End Function
