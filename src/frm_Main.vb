@@ -55,7 +55,7 @@ Public Class frm_Main
 #End Region
 #Region "Changes"
     Private Sub cb_softdisplace_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cb_softdisplace.CheckedChanged
-        _3D.Smoothing = cb_softdisplace.Checked
+        _3d.Smoothing = cb_softdisplace.Checked
     End Sub
     Private Sub nud_displacescale_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles nud_displacescale.ValueChanged
         _3d.MaxDepthPixel = nud_displacescale.Value
@@ -87,9 +87,9 @@ Public Class frm_Main
                 pb_3ddepth.Image = _3d.DepthMap_3D
                 pb_3d.Image = _3d.Anaglyph
             ElseIf rb_stereo.Checked = True Then
-                _3D.RequestStereoscopic(kinect.OptimazedImage, kinect.OptimazedDepth)
+                _3d.RequestStereoscopic(kinect.OptimazedImage, kinect.OptimazedDepth)
                 pb_3ddepth.Image = _3d.DepthMap_3D
-                pb_3d.Image = _3D.Stereoscopic_DoubleChannel
+                pb_3d.Image = _3d.Stereoscopic_DoubleChannel
             End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -102,7 +102,7 @@ Public Class frm_Main
             sav.Title = "Save File"
             ' The displayed image decides the save path. An anaglyph offers several raster
             ' formats, anything else goes to a .jps file.
-            If Object.Equals(pb_3d.Image, _3D.Anaglyph) Then
+            If Object.Equals(pb_3d.Image, _3d.Anaglyph) Then
                 sav.Filter = "JPEG|*.jpg|PNG|*.png|BMP|*.bmp|GIF|*.gif|TIFF|*.tif"
                 If sav.ShowDialog() = DialogResult.OK Then
                     Dim rr As Imaging.ImageFormat
@@ -121,7 +121,7 @@ Public Class frm_Main
                     End Select
                     ' Quality comes from nud_jpegquality, limited to 1-100 by its designer minimum
                     ' and the NumericUpDown default maximum.
-                    If _3D.SaveAnaglyph(sav.FileName, rr, nud_jpegquality.Value) = False Then
+                    If _3d.SaveAnaglyph(sav.FileName, rr, nud_jpegquality.Value) = False Then
                         MessageBox.Show("Can not save file.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Else
                         MessageBox.Show("Image saved to " & sav.FileName, "Info", MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -130,7 +130,7 @@ Public Class frm_Main
             Else
                 sav.Filter = "Stereoscopic JPEG|*.jps"
                 If sav.ShowDialog() = DialogResult.OK Then
-                    If _3D.SaveStereoscopic(sav.FileName, nud_jpegquality.Value) = False Then
+                    If _3d.SaveStereoscopic(sav.FileName, nud_jpegquality.Value) = False Then
                         MessageBox.Show("Can not save file.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Else
                         MessageBox.Show("Image saved to " & sav.FileName, "Info", MessageBoxButtons.OK, MessageBoxIcon.Information)
