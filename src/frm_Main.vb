@@ -18,14 +18,14 @@ Public Class frm_Main
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
-    Dim f As Date
+    Dim lastimagetime As Date
     Private Sub kinect_ImageUpdated() Handles kinect.ImageUpdated
         Try
-            Dim sw As TimeSpan = Date.Now - f
+            Dim interval As TimeSpan = Date.Now - lastimagetime
             ' Interval since the previous colour frame, from its seconds and milliseconds. For
             ' example, 95 ms gives 1000 / 95 = 10.53 fps.
-            lbl_fps.Text = Math.Round(1000 / (sw.Seconds * 1000 + sw.Milliseconds), 2)
-            f = Date.Now
+            lbl_fps.Text = Math.Round(1000 / (interval.Seconds * 1000 + interval.Milliseconds), 2)
+            lastimagetime = Date.Now
             pb_image.Invalidate()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -105,23 +105,23 @@ Public Class frm_Main
             If Object.Equals(pb_3d.Image, _3d.Anaglyph) Then
                 sav.Filter = "JPEG|*.jpg|PNG|*.png|BMP|*.bmp|GIF|*.gif|TIFF|*.tif"
                 If sav.ShowDialog() = DialogResult.OK Then
-                    Dim rr As Imaging.ImageFormat
+                    Dim format As Imaging.ImageFormat
                     Select Case System.IO.Path.GetExtension(sav.FileName).ToLower.Trim
                         Case ".png"
-                            rr = Imaging.ImageFormat.Png
+                            format = Imaging.ImageFormat.Png
                         Case ".bmp"
-                            rr = Imaging.ImageFormat.Bmp
+                            format = Imaging.ImageFormat.Bmp
                         Case ".gif"
-                            rr = Imaging.ImageFormat.Gif
+                            format = Imaging.ImageFormat.Gif
                         Case ".tif"
-                            rr = Imaging.ImageFormat.Tiff
+                            format = Imaging.ImageFormat.Tiff
                         ' Any extension not listed, including .jpg, is written as JPEG.
                         Case Else
-                            rr = Imaging.ImageFormat.Jpeg
+                            format = Imaging.ImageFormat.Jpeg
                     End Select
                     ' Quality comes from nud_jpegquality, limited to 1-100 by its designer minimum
                     ' and the NumericUpDown default maximum.
-                    If _3d.SaveAnaglyph(sav.FileName, rr, nud_jpegquality.Value) = False Then
+                    If _3d.SaveAnaglyph(sav.FileName, format, nud_jpegquality.Value) = False Then
                         MessageBox.Show("Can not save file.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                     Else
                         MessageBox.Show("Image saved to " & sav.FileName, "Info", MessageBoxButtons.OK, MessageBoxIcon.Information)
