@@ -1,5 +1,5 @@
 ''' <summary>
-''' The rules that the capture and save jobs rest on, at c_3D's level: one coloured pixel on a
+''' The rules that capturing and saving rest on, at c_3D's level: one coloured pixel on a
 ''' black picture, moved by its depth.
 ''' </summary>
 Public Class c_3DTests

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The Depth settings job through c_Kinect and the sensor stand-in. Started where there is no
+''' The Depth settings through c_Kinect and the sensor stand-in. Started where there is no
 ''' synchronization context, c_Kinect raises its events on the sensor's thread as the frames come.
 ''' </summary>
 Public Class c_KinectTests

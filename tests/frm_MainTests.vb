@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' The window's jobs, run as the program runs them: frm_Main starts the sensor stand-in on a
+''' What the window does, run as the program runs it: frm_Main starts the sensor stand-in on a
 ''' scene of a white square near the sensor in front of a black wall.
 ''' </summary>
 Public Class frm_MainTests
