@@ -16,8 +16,8 @@ Public Class c_Kinect
     '--MEMBER VARIABLES
     Private Const i_cropwidth As Integer = 580
     Private Const i_cropheight As Integer = 435
-    Private Const i_cropleft As Integer = 30 'the crop is the centre of the sensor's 640x480 frame
-    Private Const i_croptop As Integer = 22
+    Private Const i_cropleft As Integer = (KinectStandIn.Sensor.FrameWidth - i_cropwidth) \ 2 'the crop is the centre of the sensor's frame
+    Private Const i_croptop As Integer = (KinectStandIn.Sensor.FrameHeight - i_cropheight) \ 2
     Private Const i_nearmm As Integer = 800 'depth value 1
     Private Const i_farmm As Integer = 4000 'depth value 255
 
